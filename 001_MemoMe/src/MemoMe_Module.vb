@@ -5,7 +5,7 @@ Imports System.IO
 ''' values, one field per line of the file.
 ''' </summary>
 Module MemoMe_Module
-  Public AppPath As String = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetModules(0).FullyQualifiedName)
+  Public AppPath As String = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0).FullyQualifiedName)
   Public Const AppVersion As String = "V 1.6.0"
   Public INIFileName As String = AppPath & "\MemoMe.INI"
 
@@ -18,7 +18,7 @@ Module MemoMe_Module
   Public VoiceName As String = ""
 
   Public _txtEmail_ As String = ""
-  Public _cmbLanguage_ As String = ""
+  Public _cmbLanguage_ As String = "English"
   Public _ChkSoundFX_ As Boolean = False
   Public _cmbRecordTime_ As String = ""
   Public _cmbHow2Send_ As String = ""

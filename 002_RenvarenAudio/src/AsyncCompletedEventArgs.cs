@@ -1,9 +1,13 @@
+using System;
+
 namespace Renvaren.Audio
 {
+    public delegate void AsynCompletedEventHandler(Object sender, AsyncCompletedEventArgs e);
+
 	/// <summary>
 	/// AsyncCompletedEventArgs
 	/// </summary>
-	public class AsyncCompletedEventArgs
+	public class AsyncCompletedEventArgs : EventArgs
 	{
 		private AudioState m_State;
 		private bool m_parameter;
@@ -41,6 +45,14 @@ namespace Renvaren.Audio
 		public AudioState State 
 		{
 			get { return m_State;}
+		}
+
+		/// <summary>
+		/// True if asynchronous event is recording; false if is stopping or opening.
+		/// </summary>
+		public bool Resume
+		{
+			get { return m_parameter; }
 		}
 
 		/// <summary>

@@ -2,12 +2,25 @@ using System;
 
 namespace Renvaren.Audio
 {
+    public delegate void AsyncErrorEventHandler(Object sender, AsyncErrorEventArgs e);
+
 	/// <summary>
 	/// AsyncErrorEventArgs
 	/// </summary>
 	public class AsyncErrorEventArgs : AsyncCompletedEventArgs
 	{
 		private Exception m_exception;
+
+		private bool m_handled = false;
+
+		/// <summary>
+		/// True if handled. Exception will not be throwing after signaling.
+		/// </summary>
+		public bool Handled
+		{
+			get { return m_handled; }
+			set { m_handled = value; }
+		}
 
 		/// <summary>
 		/// Initializes a new instance of the Renvaren.Audio.AsyncErrorEventArgs class.
@@ -43,6 +56,14 @@ namespace Renvaren.Audio
 		public Exception Exception
 		{
 			get { return m_exception;}
+		}
+
+		/// <summary>
+		/// Exception of asynchronous event. Is possible to recognize exceptions here.
+		/// </summary>
+		public Exception ChosenExceptionOrNull
+		{
+			get { return m_exception; }
 		}
 	}
 }

@@ -17,9 +17,9 @@ namespace Renvaren.Audio
 		{
 			IntPtr pDecoder = IntPtr.Zero;
 		
-			// The out pointer starts as IntPtr.Zero and holds the native decoder handle after the
+			// The pointer starts as IntPtr.Zero and holds the native decoder handle after the
 			// factory call.
-			Renvaren.Audio.Imports.AudioDecoder.CreateRAFDecoder( out pDecoder );
+			Renvaren.Audio.Imports.AudioDecoder.CreateRAFDecoder( ref pDecoder );
 			this.IAudioDecoder = pDecoder;
 		}
 	}

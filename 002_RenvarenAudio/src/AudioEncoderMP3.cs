@@ -21,7 +21,7 @@ namespace Renvaren.Audio
 				// The MP3 entry point may be missing from the native library. The error is
 				// rethrown with the library's MP3 message, and the original is kept as the inner
 				// exception.
-				Imports.AudioEncoder.CreateMP3Encoder( out pEncoder );
+				Imports.AudioEncoder.CreateMP3Encoder( ref pEncoder );
 				this.IAudioEncoder = pEncoder;
 			}
 			catch (MissingMethodException e) 

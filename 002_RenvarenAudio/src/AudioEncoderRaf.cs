@@ -17,9 +17,9 @@ namespace Renvaren.Audio
 		{
 			IntPtr pEncoder = IntPtr.Zero;
 
-			// The out pointer starts as IntPtr.Zero and holds the native encoder handle after the
+			// The pointer starts as IntPtr.Zero and holds the native encoder handle after the
 			// factory call.
-			Imports.AudioEncoder.CreateRAFEncoder( out pEncoder );
+			Imports.AudioEncoder.CreateRAFEncoder( ref pEncoder );
 			this.IAudioEncoder = pEncoder;
 		}
 	}

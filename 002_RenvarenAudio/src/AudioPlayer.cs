@@ -444,7 +444,7 @@ namespace Renvaren.Audio
 
 			// m_pPlayer is set before any later step can throw, so Dispose or the finalizer still
 			// releases it.
-			bool ret = Imports.AudioPlayer.IAudioPlayer_CreateAudioPlayer( out this.m_pPlayer );
+			bool ret = Imports.AudioPlayer.IAudioPlayer_CreateAudioPlayer( ref this.m_pPlayer );
 			if (!ret) 
 			{ 				
 				throw new AudioException("CreateAudioPlayer");

@@ -32,7 +32,7 @@ namespace Renvaren.Audio
 			IntPtr pEncoder = IntPtr.Zero;
 			// The native custom encoder is created first, so the managed callbacks below can be
 			// attached to it.
-			Imports.CustomEncoder.CreateCustomEncoder( out pEncoder );
+			Imports.CustomEncoder.CreateCustomEncoder( ref pEncoder );
 			this.IAudioEncoder = pEncoder;
 			
 			// functions

@@ -35,7 +35,7 @@ namespace Renvaren.Audio
 			m_pIUnknown = Marshal.GetComInterfaceForObject(this,typeof (IAudioCustomFilter));
 
 			IntPtr pFilter = IntPtr.Zero;
-			Imports.AudioFilter.CreateCustomFilter( out pFilter, m_pIUnknown);
+			Imports.AudioFilter.CreateCustomFilter( ref pFilter, m_pIUnknown);
 
 			this.IAudioFilter = pFilter;
 		}
