@@ -63,6 +63,7 @@ RIOStream *stream_open_file(const char *name, const char *mode);
 void stream_close_file(RIOStream *s);
 
 void add_error(const char *fmt, ...);
+void ResetErrors(void);
 
 /* Decoders give 16-bit PCM at the rate and channels of the data. */
 typedef struct Decoder Decoder;

@@ -677,10 +677,7 @@ EXPORT int IAudioEncoder_FinalizeEncoding(Encoder *e)
 EXPORT unsigned IAudioEncoder_Release(Encoder *e)
 {
     unsigned refs = --e->refs;
-    if (refs == 0) {
-        if (e->stream && e->kind != KIND_CUSTOM)
-            e->finalize(e);
+    if (refs == 0)
         free(e);
-    }
     return refs;
 }
