@@ -36,9 +36,11 @@ namespace Renvaren.Audio
 		/// </summary>
 		int NInit(int averageBytesPerSecond, short blockAlign, short channels, int sampleRate, int bitsPerSample);
 		/// <summary>
-		/// SizeParamIndex 1 sizes the array from bytesRecorded, so buffer holds that many bytes.
-		/// Both the bytes and bytesRecorded are marshaled back after the call.
+		/// The engine hands buffers of 65536 bytes, of which bytesRecorded are audio. A size
+		/// taken from the by-reference bytesRecorded cannot be marshaled by Mono on 64-bit. Both the
+		/// bytes and bytesRecorded are marshaled back after the call.
 		/// </summary>
-		int NApply([MarshalAs(UnmanagedType.LPArray, SizeParamIndex = 1), In, Out] byte[] buffer, [In, Out] ref int bytesRecorded);
+		int NApply([MarshalAs(UnmanagedType.LPArray, SizeConst = 65536), In, Out] byte[] buffer, [In, Out] ref int bytesRecorded);
 	}
+
 }

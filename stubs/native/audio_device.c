@@ -154,6 +154,25 @@ static void gain(Filter *f, const WaveFormat *fmt, void *buf, int bytes)
     }
 }
 
+/* NApply takes buffers of APPLY_BUFFER bytes: the audio goes in pieces, and what each piece
+ * keeps is put back together. */
+#define APPLY_BUFFER 65536
+
+static void custom_apply(Filter *f, NApplyFn apply, uint8_t *buf, int *bytes)
+{
+    static __thread uint8_t piece[APPLY_BUFFER];
+    int done, kept = 0;
+    for (done = 0; done < *bytes; done += APPLY_BUFFER) {
+        int given = *bytes - done > APPLY_BUFFER ? APPLY_BUFFER : *bytes - done, n = given, ret = 0;
+        memcpy(piece, buf + done, n);
+        apply(f->com, piece, &n, &ret);
+        n = n < 0 ? 0 : n > given ? given : n;
+        memmove(buf + kept, piece, n);
+        kept += n;
+    }
+    *bytes = kept;
+}
+
 void filter_apply(Filter *head, const WaveFormat *fmt, void *buf, int *bytes)
 {
     Filter *f;
@@ -169,7 +188,7 @@ void filter_apply(Filter *head, const WaveFormat *fmt, void *buf, int *bytes)
                                fmt->nSamplesPerSec, fmt->wBitsPerSample, &ret);
             f->inited = *fmt;
         }
-        ((NApplyFn)vtbl[4])(f->com, buf, bytes, &ret);
+        custom_apply(f, (NApplyFn)vtbl[4], buf, bytes);
     }
 }
 
