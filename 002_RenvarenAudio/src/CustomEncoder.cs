@@ -219,10 +219,11 @@ namespace Renvaren.Audio
 				this.m_buffer = new byte[count];
 			}
 
-			// Copies count bytes from the start of the native frame into the reused array.
+			// Copies count bytes from the start of the native frame into the reused array, which
+			// goes to the subclass's EncodeFrame.
 			Marshal.Copy ( buffer, this.m_buffer, 0, count );
 			
-			base.EncodeFrame( this.m_buffer, 0, count );
+			EncodeFrame( this.m_buffer, 0, count );
 		}
 		/// <summary>
 		/// Returns the new propertes of encoder that are supported by audio player.
@@ -293,8 +294,8 @@ namespace Renvaren.Audio
 			// false, so nothing previously written into the block is freed before it is
 			// overwritten.
 			Marshal.StructureToPtr(this.m_prop, m_pProp, false);
-			// The address is written as 32 bits, which holds only a 32-bit pointer.
-			Marshal.WriteInt32(pProp, m_pProp.ToInt32());
+			// The address is written at the pointer's full width.
+			Marshal.WriteIntPtr(pProp, m_pProp);
 		}
 		
 		private int Native_FinalizeEncoding() 

@@ -499,8 +499,15 @@ static int custom_open(Encoder *e)
 {
     uint8_t prop[20];
     memcpy(prop, &e->fmt, sizeof(prop));
+    void *format = NULL;
     prop[18] = (uint8_t)e->quality;
-    return ((int (*)(RIOStream *, void *))e->custom.fnOpen)(e->stream, prop);
+    if (!((int (*)(RIOStream *, void *))e->custom.fnOpen)(e->stream, prop))
+        return 0;
+    /* the encoder says which format it takes */
+    ((void (*)(void **))e->custom.fnGetProperties)(&format);
+    if (format)
+        memcpy(&e->fmt, format, sizeof(WaveFormat));
+    return 1;
 }
 
 static int custom_encode(Encoder *e, const void *buf, int bytes)

@@ -682,6 +682,7 @@ EXPORT int IAudioRec_Open(Recorder *r, SAudioRecOpen *open, RIOStream *stream, E
         r->file = NULL;
         return 0;
     }
+    r->fmt = enc->fmt;
     if (before) {
         /* resume: what was recorded comes first again */
         int bytes = frame_bytes(&r->fmt, g_rec_buffer_ms), frames;
