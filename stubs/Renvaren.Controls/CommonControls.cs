@@ -88,6 +88,8 @@ namespace Renvaren.Controls.CommonControls
         protected override void OnMouseUp(MouseEventArgs e)
         {
             base.OnMouseUp(e);
+            if (!Enabled)
+                return;
             for (int i = 0; i < m_items.Count; i++)
             {
                 if (ItemBounds(i).Contains(e.Location))
