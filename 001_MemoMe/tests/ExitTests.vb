@@ -1,0 +1,22 @@
+Public Class ExitTests
+    <Fact>
+    Public Sub MinimizeSettingRingsAndMinimizesInsteadOfClosing()
+        Using app As New App(App.Ini(soundFX:=True, minimize:=True))
+            App.Click(app.Form.btnAPPEXIT)
+            Assert.Equal({"PlaySound Splat", "PlaySound Tick", "PlaySound Doorbell", "ShowWindow 6"}, app.Phone().ToArray())
+            Assert.True(app.Form.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExitThanksWithTheGongAndCloses()
+        Using app As New App(App.Ini(soundFX:=True))
+            Dim sw As Stopwatch = Stopwatch.StartNew()
+            App.Click(app.Form.btnAPPEXIT)
+            Assert.InRange(sw.ElapsedMilliseconds, 3000, 6000)
+            Assert.Equal("Thank You", app.Form.lblINFO.Text)
+            Assert.Equal({"PlaySound Splat", "PlaySound Tick", "PlaySound Gong"}, app.Phone().ToArray())
+            Assert.True(Dialogs.WaitFor(Function() Not app.Form.Visible))
+        End Using
+    End Sub
+End Class

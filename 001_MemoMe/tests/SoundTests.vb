@@ -1,0 +1,15 @@
+Public Class SoundTests
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub CuesPlayOnlyWithSoundEffects(ByVal soundFX As Boolean)
+        Using app As New App(App.Ini(soundFX:=soundFX))
+            Dim cues() As String = {"RecStart", "RecEnd", "Tick", "Error", "Alarm2", "Sonar", "Doorbell", "Gong", "Splat"}
+            For Each cue As String In cues
+                PlayEmbeddedWAV(cue & ".wav")
+            Next
+            Dim expected = If(soundFX, {"Splat"}.Concat(cues).Select(Function(cue) "PlaySound " & cue).ToArray(), New String() {})
+            Assert.Equal(expected, app.Phone().ToArray())
+        End Using
+    End Sub
+End Class
