@@ -5,14 +5,14 @@ Public Class ConfigTests
     <InlineData("Nowhere", "me@example.com", False, False)>
     <InlineData("Work", "not an address", False, False)>
     Public Sub SaveSendsTheWelcomeMailThenWritesTheIni(ByVal account As String, ByVal email As String, ByVal saved As Boolean, ByVal mailed As Boolean)
-        Using app As New App(Nothing)
+        Using app As New MemoApp(Nothing)
             Dim frm As fMain = app.Form
             frm.txtEmail.Text = email
             frm.cmbHow2Send.Text = account
             frm.cmbRecordTime.Text = "60"
             frm.chkSoundCompress.Checked = True
             frm.chkMinimize.Checked = True
-            App.Click(frm.btnOK)
+            MemoApp.Click(frm.btnOK)
 
             Dim outbox As String = Path.Combine(app.Store, "Work", "Outbox")
             Dim mails() As String = If(Directory.Exists(outbox), Directory.GetFiles(outbox, "*.eml"), {})
@@ -32,25 +32,25 @@ Public Class ConfigTests
 
     <Fact>
     Public Sub FailedSaveKeepsTheIniAsItWas()
-        Using app As New App(App.Ini())
+        Using app As New MemoApp(MemoApp.Ini())
             Dim before() As String = File.ReadAllLines(INIFileName)
             app.Form.cmbHow2Send.Text = "Nowhere"
             app.Form.cmbRecordTime.Text = "90"
-            App.Click(app.Form.btnOK)
+            MemoApp.Click(app.Form.btnOK)
             Assert.Equal(before, File.ReadAllLines(INIFileName))
         End Using
     End Sub
 
     <Fact>
     Public Sub EmptyFieldGetsTheFocusAndNothingIsSaved()
-        Using app As New App(Nothing)
+        Using app As New MemoApp(Nothing)
             Dim frm As fMain = app.Form
             frm.txtEmail.Text = ""
-            App.Click(frm.btnOK)
+            MemoApp.Click(frm.btnOK)
             Assert.Same(frm.txtEmail, frm.ActiveControl)
             frm.txtEmail.Text = "me@example.com"
             frm.cmbRecordTime.Text = ""
-            App.Click(frm.btnOK)
+            MemoApp.Click(frm.btnOK)
             Assert.Same(frm.cmbRecordTime, frm.ActiveControl)
             Assert.False(File.Exists(INIFileName))
         End Using
@@ -58,11 +58,11 @@ Public Class ConfigTests
 
     <Fact>
     Public Sub KeyboardButtonTogglesTheInputPanel()
-        Using app As New App(App.Ini())
+        Using app As New MemoApp(MemoApp.Ini())
             Dim enabled As Boolean = app.Form.InputPanel1.Enabled
-            App.Click(app.Form.btnKB)
+            MemoApp.Click(app.Form.btnKB)
             Assert.Equal(Not enabled, app.Form.InputPanel1.Enabled)
-            App.Click(app.Form.btnKB)
+            MemoApp.Click(app.Form.btnKB)
             Assert.Equal(enabled, app.Form.InputPanel1.Enabled)
         End Using
     End Sub

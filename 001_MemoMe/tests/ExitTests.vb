@@ -1,8 +1,8 @@
 Public Class ExitTests
     <Fact>
     Public Sub MinimizeSettingRingsAndMinimizesInsteadOfClosing()
-        Using app As New App(App.Ini(soundFX:=True, minimize:=True))
-            App.Click(app.Form.btnAPPEXIT)
+        Using app As New MemoApp(MemoApp.Ini(soundFX:=True, minimize:=True))
+            MemoApp.Click(app.Form.btnAPPEXIT)
             Assert.Equal({"PlaySound Splat", "PlaySound Tick", "PlaySound Doorbell", "ShowWindow 6"}, app.Phone().ToArray())
             Assert.True(app.Form.Visible)
         End Using
@@ -10,9 +10,9 @@ Public Class ExitTests
 
     <Fact>
     Public Sub ExitThanksWithTheGongAndCloses()
-        Using app As New App(App.Ini(soundFX:=True))
+        Using app As New MemoApp(MemoApp.Ini(soundFX:=True))
             Dim sw As Stopwatch = Stopwatch.StartNew()
-            App.Click(app.Form.btnAPPEXIT)
+            MemoApp.Click(app.Form.btnAPPEXIT)
             Assert.InRange(sw.ElapsedMilliseconds, 3000, 6000)
             Assert.Equal("Thank You", app.Form.lblINFO.Text)
             Assert.Equal({"PlaySound Splat", "PlaySound Tick", "PlaySound Gong"}, app.Phone().ToArray())

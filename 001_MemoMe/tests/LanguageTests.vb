@@ -4,16 +4,16 @@ Public Class LanguageTests
     <InlineData("Hebrew", ContentAlignment.TopRight, HorizontalAlignment.Right, "שורת נושא למזכר")>
     Public Sub DialogsTakeTheLanguagesTextAndAlignment(ByVal language As String, ByVal confirmAlign As ContentAlignment, ByVal subjectAlign As HorizontalAlignment, ByVal subjectLabel As String)
         Dim seen As New List(Of Object)
-        Using app As New App(App.Ini(language:=language))
+        Using app As New MemoApp(MemoApp.Ini(language:=language))
             app.Dialogs.Dispose()
             Using dlg As New Dialogs(Sub(frm)
                                          If TypeOf frm Is frmConfirm Then
                                              seen.Add(CType(frm, frmConfirm).lblMSG.TextAlign)
-                                             App.Click(CType(frm, frmConfirm).btnOK)
+                                             MemoApp.Click(CType(frm, frmConfirm).btnOK)
                                          Else
                                              Dim subject As frmSubjectLine = CType(frm, frmSubjectLine)
                                              seen.AddRange({subject.txtMemoSubject.TextAlign, subject.lblMSG.Text})
-                                             App.Click(subject.btnCANCEL)
+                                             MemoApp.Click(subject.btnCANCEL)
                                          End If
                                      End Sub)
                 Assert.True(Confirm("?"))
@@ -26,15 +26,15 @@ Public Class LanguageTests
     <Fact>
     Public Sub SubjectDialogShowsTheKeyboardAndReturnsTheText()
         Dim keyboard As New List(Of Boolean)
-        Using app As New App(App.Ini())
+        Using app As New MemoApp(MemoApp.Ini())
             app.Dialogs.Dispose()
             Using dlg As New Dialogs(Sub(frm)
                                          Dim subject As frmSubjectLine = CType(frm, frmSubjectLine)
                                          keyboard.Add(subject.InputPanel1.Enabled)
-                                         App.Click(subject.btnKB)
+                                         MemoApp.Click(subject.btnKB)
                                          keyboard.Add(subject.InputPanel1.Enabled)
                                          subject.txtMemoSubject.Text = "Groceries"
-                                         App.Click(subject.btnOK)
+                                         MemoApp.Click(subject.btnOK)
                                          keyboard.Add(subject.InputPanel1.Enabled)
                                      End Sub)
                 Assert.Equal("Groceries", GetSubjectLine())

@@ -3,7 +3,7 @@ Public Class SoundTests
     <InlineData(True)>
     <InlineData(False)>
     Public Sub CuesPlayOnlyWithSoundEffects(ByVal soundFX As Boolean)
-        Using app As New App(App.Ini(soundFX:=soundFX))
+        Using app As New MemoApp(MemoApp.Ini(soundFX:=soundFX))
             Dim cues() As String = {"RecStart", "RecEnd", "Tick", "Error", "Alarm2", "Sonar", "Doorbell", "Gong", "Splat"}
             For Each cue As String In cues
                 PlayEmbeddedWAV(cue & ".wav")

@@ -1,7 +1,7 @@
 Public Class StartTests
     <Fact>
     Public Sub WithoutIniShowsMessageAndConfigPanel()
-        Using app As New App(Nothing)
+        Using app As New MemoApp(Nothing)
             Assert.Contains(app.Dialogs.Shown, Function(s) s.Contains("INI file was not found"))
             Assert.Equal(2, app.Form.ToolbarControl1.SelectedIndex)
             Assert.Same(app.Form.panelConfig, app.Form.Controls(0))
@@ -12,7 +12,7 @@ Public Class StartTests
     <InlineData(False, 0)>
     <InlineData(True, 1)>
     Public Sub WithIniFillsConfigAndOpensHomeOrAutoPilot(ByVal autoPilot As Boolean, ByVal panel As Integer)
-        Using app As New App(App.Ini(recordTime:="60", autoPilot:=autoPilot, compress:=True, subjectLine:=True))
+        Using app As New MemoApp(MemoApp.Ini(recordTime:="60", autoPilot:=autoPilot, compress:=True, subjectLine:=True))
             Dim frm As fMain = app.Form
             Assert.Empty(app.Dialogs.Shown)
             Assert.Equal(panel, frm.ToolbarControl1.SelectedIndex)

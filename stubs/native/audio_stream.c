@@ -70,10 +70,17 @@ SETTER(Write, write)
 SETTER(Seek, seek)
 SETTER(IsEOF, isEOF)
 
+/* Opens a file of the engine's own; the phone's "\" separators are taken as "/". */
 RIOStream *stream_open_file(const char *name, const char *mode)
 {
-    FILE *f = fopen(name, mode);
+    char *path = strdup(name), *c;
+    FILE *f;
     RIOStream *s;
+    for (c = path; *c; c++)
+        if (*c == '\\')
+            *c = '/';
+    f = fopen(path, mode);
+    free(path);
     if (f == NULL) {
         add_error("cannot open file '%s'", name);
         return NULL;

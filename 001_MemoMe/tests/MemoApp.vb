@@ -4,7 +4,7 @@ Imports System.Reflection
 ''' Starts fMain as the program does: a mail store with the account "Work", the phone's log, the
 ''' settings file given, and a Dialogs that answers what comes up.
 ''' </summary>
-Public Class App
+Public Class MemoApp
     Implements IDisposable
 
     Public Form As fMain
@@ -83,6 +83,42 @@ Public Class App
         GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Form.ToolbarControl1, {tap})
         Application.DoEvents()
     End Sub
+
+    ''' <summary>
+    ''' The mails in the outbox of an account.
+    ''' </summary>
+    Public Function Outbox(Optional ByVal account As String = "Work") As String()
+        Dim folder As String = Path.Combine(Store, account, "Outbox")
+        Return If(Directory.Exists(folder), Directory.GetFiles(folder, "*.eml").Select(Function(f) File.ReadAllText(f)).ToArray(), New String() {})
+    End Function
+
+    ''' <summary>
+    ''' The bytes of a mail's attachment, from its base64 part.
+    ''' </summary>
+    Public Shared Function Attachment(ByVal mail As String, ByVal name As String) As Byte()
+        Dim part As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(mail, "name=""?" & Text.RegularExpressions.Regex.Escape(name) & "[\s\S]*?\r?\n\r?\n([A-Za-z0-9+/=\r\n]+)")
+        Assert.True(part.Success, "no attachment " & name)
+        Return Convert.FromBase64String(part.Groups(1).Value.Replace(vbCr, "").Replace(vbLf, ""))
+    End Function
+
+    ''' <summary>
+    ''' Gives the microphone a WAV of a 440 Hz tone, 16-bit mono at 8000 Hz.
+    ''' </summary>
+    Public Shared Function Microphone(ByVal seconds As Integer) As String
+        Dim mic As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".wav")
+        Using writer As New BinaryWriter(File.Create(mic))
+            Dim samples As Integer = 8000 * seconds
+            writer.Write(Text.Encoding.ASCII.GetBytes("RIFF")) : writer.Write(36 + samples * 2)
+            writer.Write(Text.Encoding.ASCII.GetBytes("WAVEfmt ")) : writer.Write(16) : writer.Write(CShort(1)) : writer.Write(CShort(1))
+            writer.Write(8000) : writer.Write(16000) : writer.Write(CShort(2)) : writer.Write(CShort(16))
+            writer.Write(Text.Encoding.ASCII.GetBytes("data")) : writer.Write(samples * 2)
+            For i As Integer = 0 To samples - 1
+                writer.Write(CShort(8000 * Math.Sin(2 * Math.PI * 440 * i / 8000)))
+            Next
+        End Using
+        Environment.SetEnvironmentVariable("RENVAREN_AUDIO_IN", mic)
+        Return mic
+    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Dialogs.Dispose()
