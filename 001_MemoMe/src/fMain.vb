@@ -282,6 +282,7 @@ Resend:
             PlayEmbeddedWAV("Gong.wav")
             lblINFO.Text = "Thank You"
             panelToolbar.Visible = False
+            panelSplash.Show()
             panelSplash.BringToFront()
             Application.DoEvents()
 
