@@ -90,6 +90,16 @@ namespace Renvaren.Audio.Tests
         }
 
         [Fact]
+        public void MissingFileGivesAudioExceptionWithDetail()
+        {
+            using (AudioPlayer player = new AudioPlayer())
+            {
+                AudioException e = Assert.Throws<AudioException>(() => player.Open(Device.TempFile(".wav")));
+                Assert.StartsWith("OpenAudioPlayer: cannot open file '", e.Message);
+            }
+        }
+
+        [Fact]
         public void BufferLengthIsAtLeast100Milliseconds()
         {
             int before = AudioPlayer.BufferLength;

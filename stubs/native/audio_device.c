@@ -86,6 +86,40 @@ static int set_callback(Notifier *n, void *sender, Callback cb, int param)
     return 1;
 }
 
+/* ---- the worker thread of a player or recorder ---- */
+typedef struct {
+    pthread_mutex_t lock;
+    pthread_cond_t cond;
+    pthread_t thread;
+    int started, quit;
+    Notifier n;
+} Worker;
+
+static void worker_init(Worker *w)
+{
+    pthread_mutex_init(&w->lock, NULL);
+    pthread_mutex_init(&w->n.lock, NULL);
+    pthread_cond_init(&w->cond, NULL);
+}
+
+static void worker_start(Worker *w, void *(*run)(void *), void *arg)
+{
+    if (!w->started)
+        pthread_create(&w->thread, NULL, run, arg);
+    w->started = 1;
+}
+
+/* Asks the worker to end and waits for it: no callback comes after this. */
+static void worker_stop(Worker *w)
+{
+    pthread_mutex_lock(&w->lock);
+    w->quit = 1;
+    pthread_cond_broadcast(&w->cond);
+    pthread_mutex_unlock(&w->lock);
+    if (w->started)
+        pthread_join(w->thread, NULL);
+}
+
 /* ---- filters ---- */
 #define AFM_GAIN_SETLEVEL 17
 enum { FILTER_GAIN, FILTER_CUSTOM };
@@ -296,10 +330,8 @@ void converter_close(Converter *c)
 enum { APCM_OPEN = 1, APCM_CLOSE, APCM_PLAY, APCM_PAUSE, APCM_STOP, APCM_FORWARD, APCM_REWIND, APCM_SETPOSITION };
 
 typedef struct {
-    pthread_mutex_t lock;
-    pthread_cond_t cond;
-    pthread_t thread;
-    int started, quit, async, state;
+    Worker w;
+    int async, state;
     Decoder *dec;
     RIOStream *file;
     Filter *filter;
@@ -307,7 +339,6 @@ typedef struct {
     uint32_t pos;
     int64_t t0, played_us;
     SNDFILE *speaker;
-    Notifier n;
 } Player;
 
 static void player_quiet(Player *p)
@@ -329,12 +360,12 @@ static void *player_worker(void *arg)
 {
     Player *p = arg;
     uint8_t *buf = NULL;
-    pthread_mutex_lock(&p->lock);
-    while (!p->quit) {
+    pthread_mutex_lock(&p->w.lock);
+    while (!p->w.quit) {
         int mode = p->state & APS_MASK, bytes, n, i;
         if (!(p->state & APS_OPENED) || mode == 0 || mode == APS_PAUSED) {
             player_quiet(p);
-            pthread_cond_wait(&p->cond, &p->lock);
+            pthread_cond_wait(&p->w.cond, &p->w.lock);
             continue;
         }
         bytes = frame_bytes(&p->dec->prop.Wfx, g_player_buffer_ms);
@@ -352,9 +383,9 @@ static void *player_worker(void *arg)
                 p->state = APS_OPENED;
                 player_quiet(p);
                 player_rewind_to(p, 0);
-                pthread_mutex_unlock(&p->lock);
-                notify(&p->n, p, APCM_STOP, 1, 0);
-                pthread_mutex_lock(&p->lock);
+                pthread_mutex_unlock(&p->w.lock);
+                notify(&p->w.n, p, APCM_STOP, 1, 0);
+                pthread_mutex_lock(&p->w.lock);
                 continue;
             }
             if (p->dec->prop.Wfx.wBitsPerSample == 16)
@@ -368,12 +399,12 @@ static void *player_worker(void *arg)
             p->pos += n;
         }
         p->played_us += (int64_t)bytes * 1000000 / p->dec->prop.Wfx.nAvgBytesPerSec;
-        pthread_mutex_unlock(&p->lock);
+        pthread_mutex_unlock(&p->w.lock);
         sleep_until(p->t0 + p->played_us);
-        pthread_mutex_lock(&p->lock);
+        pthread_mutex_lock(&p->w.lock);
     }
     player_quiet(p);
-    pthread_mutex_unlock(&p->lock);
+    pthread_mutex_unlock(&p->w.lock);
     free(buf);
     return NULL;
 }
@@ -381,9 +412,7 @@ static void *player_worker(void *arg)
 EXPORT int IAudioPlayer_CreateAudioPlayer(Player **pp)
 {
     Player *p = calloc(1, sizeof(Player));
-    pthread_mutex_init(&p->lock, NULL);
-    pthread_mutex_init(&p->n.lock, NULL);
-    pthread_cond_init(&p->cond, NULL);
+    worker_init(&p->w);
     p->volume = 0xFFFF;
     *pp = p;
     return 1;
@@ -416,11 +445,8 @@ EXPORT int IAudioPlayer_Open(Player *p, const char *fileName, RIOStream *stream,
     }
     p->dec = dec;
     p->state = APS_OPENED;
-    if (!p->started) {
-        pthread_create(&p->thread, NULL, player_worker, p);
-        p->started = 1;
-    }
-    notify(&p->n, p, APCM_OPEN, 1, 0);
+    worker_start(&p->w, player_worker, p);
+    notify(&p->w.n, p, APCM_OPEN, 1, 0);
     return 1;
 }
 
@@ -428,7 +454,7 @@ EXPORT int IAudioPlayer_Open(Player *p, const char *fileName, RIOStream *stream,
 static int player_command(Player *p, int msg, int need, int state)
 {
     int ok;
-    pthread_mutex_lock(&p->lock);
+    pthread_mutex_lock(&p->w.lock);
     ok = (p->state & APS_OPENED) && (need < 0 || need == (p->state & APS_MASK) || (need == APS_PLAYING && (p->state & APS_MASK) != 0));
     if (ok) {
         if (state == APS_PLAYING && (p->state & APS_MASK) != APS_PLAYING) {
@@ -438,12 +464,12 @@ static int player_command(Player *p, int msg, int need, int state)
         if (state == 0)
             player_rewind_to(p, 0);
         p->state = APS_OPENED | state;
-        pthread_cond_broadcast(&p->cond);
+        pthread_cond_broadcast(&p->w.cond);
     } else {
         add_error("player: command %d not possible in state %d", msg, p->state);
     }
-    pthread_mutex_unlock(&p->lock);
-    notify(&p->n, p, msg, ok, 0);
+    pthread_mutex_unlock(&p->w.lock);
+    notify(&p->w.n, p, msg, ok, 0);
     return ok;
 }
 
@@ -464,23 +490,23 @@ EXPORT int IAudioPlayer_Rewind(Player *p, int start)
 EXPORT int IAudioPlayer_GetPosition(Player *p)
 {
     int pos;
-    pthread_mutex_lock(&p->lock);
+    pthread_mutex_lock(&p->w.lock);
     pos = (int)p->pos;
-    pthread_mutex_unlock(&p->lock);
+    pthread_mutex_unlock(&p->w.lock);
     return pos;
 }
 
 EXPORT int IAudioPlayer_SetPosition(Player *p, int pos)
 {
     int ok;
-    pthread_mutex_lock(&p->lock);
+    pthread_mutex_lock(&p->w.lock);
     ok = (p->state & APS_OPENED) && pos >= 0;
     if (ok)
         player_rewind_to(p, (uint32_t)pos);
     else
         add_error("player: cannot set position %d", pos);
-    pthread_mutex_unlock(&p->lock);
-    notify(&p->n, p, APCM_SETPOSITION, ok, 0);
+    pthread_mutex_unlock(&p->w.lock);
+    notify(&p->w.n, p, APCM_SETPOSITION, ok, 0);
     return ok;
 }
 
@@ -494,22 +520,17 @@ EXPORT void IAudioPlayer_SetVolume(Player *p, uint16_t volume) { p->volume = vol
 
 EXPORT int IAudioPlayer_SetCallback(Player *p, Callback cb, int param)
 {
-    return set_callback(&p->n, p, cb, param);
+    return set_callback(&p->w.n, p, cb, param);
 }
 
 EXPORT int IAudioPlayer_Release(Player *p)
 {
-    pthread_mutex_lock(&p->lock);
-    p->quit = 1;
-    pthread_cond_broadcast(&p->cond);
-    pthread_mutex_unlock(&p->lock);
-    if (p->started)
-        pthread_join(p->thread, NULL);
+    worker_stop(&p->w);
     if (p->dec)
         decoder_close(p->dec);
     stream_close_file(p->file);
     if (p->state & APS_OPENED)
-        notify(&p->n, p, APCM_CLOSE, 1, 0);
+        notify(&p->w.n, p, APCM_CLOSE, 1, 0);
     free(p);
     return 0;
 }
@@ -522,10 +543,8 @@ EXPORT int IAudioPlayer_Release(Player *p)
 enum { ARCM_OPEN = 1, ARCM_CLOSE, ARCM_RECORD, ARCM_PAUSE, ARCM_PREPAREFILESIZE, ARCM_SETPOSITION };
 
 typedef struct {
-    pthread_mutex_t lock;
-    pthread_cond_t cond;
-    pthread_t thread;
-    int started, quit, async, state;
+    Worker w;
+    int async, state;
     Encoder *enc;
     RIOStream *stream, *file;
     WaveFormat fmt;
@@ -533,7 +552,6 @@ typedef struct {
     Converter *mic;
     uint64_t recorded;
     int64_t t0, captured_us, last_capture;
-    Notifier n;
 } Recorder;
 
 /* One buffer from the microphone in the recording format, silence past its end; returns the
@@ -557,20 +575,20 @@ static void *recorder_worker(void *arg)
 {
     Recorder *r = arg;
     uint8_t *buf = NULL;
-    pthread_mutex_lock(&r->lock);
-    while (!r->quit) {
+    pthread_mutex_lock(&r->w.lock);
+    while (!r->w.quit) {
         int bytes, n;
         if ((r->state & ~ARS_OPENED) != ARS_RECORDING) {
-            pthread_cond_wait(&r->cond, &r->lock);
+            pthread_cond_wait(&r->w.cond, &r->w.lock);
             continue;
         }
         bytes = frame_bytes(&r->fmt, g_rec_buffer_ms);
         buf = realloc(buf, bytes);
         r->captured_us += (int64_t)bytes * 1000000 / r->fmt.nAvgBytesPerSec;
-        pthread_mutex_unlock(&r->lock);
+        pthread_mutex_unlock(&r->w.lock);
         sleep_until(r->t0 + r->captured_us);
-        pthread_mutex_lock(&r->lock);
-        if (r->quit || (r->state & ~ARS_OPENED) != ARS_RECORDING)
+        pthread_mutex_lock(&r->w.lock);
+        if (r->w.quit || (r->state & ~ARS_OPENED) != ARS_RECORDING)
             continue;
         capture(r, buf, bytes);
         r->last_capture = now_us();
@@ -579,7 +597,7 @@ static void *recorder_worker(void *arg)
         if (encoder_encode(r->enc, buf, n))
             r->recorded += bytes;
     }
-    pthread_mutex_unlock(&r->lock);
+    pthread_mutex_unlock(&r->w.lock);
     free(buf);
     return NULL;
 }
@@ -587,9 +605,7 @@ static void *recorder_worker(void *arg)
 EXPORT int IAudioRec_CreateAudioRec(Recorder **pr)
 {
     Recorder *r = calloc(1, sizeof(Recorder));
-    pthread_mutex_init(&r->lock, NULL);
-    pthread_mutex_init(&r->n.lock, NULL);
-    pthread_cond_init(&r->cond, NULL);
+    worker_init(&r->w);
     *pr = r;
     return 1;
 }
@@ -699,16 +715,15 @@ EXPORT int IAudioRec_Open(Recorder *r, SAudioRecOpen *open, RIOStream *stream, E
     if (mic && *mic)
         r->mic = converter_open(mic, r->fmt.nChannels, r->fmt.nSamplesPerSec);
     r->state = ARS_OPENED;
-    pthread_create(&r->thread, NULL, recorder_worker, r);
-    r->started = 1;
-    notify(&r->n, r, ARCM_OPEN, 1, open->m_bResume);
+    worker_start(&r->w, recorder_worker, r);
+    notify(&r->w.n, r, ARCM_OPEN, 1, open->m_bResume);
     return 1;
 }
 
 static int recorder_command(Recorder *r, int msg, int state)
 {
     int ok;
-    pthread_mutex_lock(&r->lock);
+    pthread_mutex_lock(&r->w.lock);
     ok = (r->state & ARS_OPENED) != 0;
     if (ok) {
         if (state == ARS_RECORDING && (r->state & ~ARS_OPENED) != ARS_RECORDING) {
@@ -716,12 +731,12 @@ static int recorder_command(Recorder *r, int msg, int state)
             r->captured_us = 0;
         }
         r->state = ARS_OPENED | state;
-        pthread_cond_broadcast(&r->cond);
+        pthread_cond_broadcast(&r->w.cond);
     } else {
         add_error("recorder: not open");
     }
-    pthread_mutex_unlock(&r->lock);
-    notify(&r->n, r, msg, ok, state == ARS_RECORDING);
+    pthread_mutex_unlock(&r->w.lock);
+    notify(&r->w.n, r, msg, ok, state == ARS_RECORDING);
     return ok;
 }
 
@@ -732,14 +747,14 @@ EXPORT int IAudioRec_Pause(Recorder *r) { return recorder_command(r, ARCM_PAUSE,
 EXPORT int IAudioRec_SetPosition(Recorder *r, uint32_t pos)
 {
     (void)pos;
-    notify(&r->n, r, ARCM_SETPOSITION, (r->state & ARS_OPENED) != 0, 0);
+    notify(&r->w.n, r, ARCM_SETPOSITION, (r->state & ARS_OPENED) != 0, 0);
     return (r->state & ARS_OPENED) != 0;
 }
 
 EXPORT int IAudioRec_PrepareFileSize(Recorder *r, uint32_t size)
 {
     (void)size;
-    notify(&r->n, r, ARCM_PREPAREFILESIZE, (r->state & ARS_OPENED) != 0, 0);
+    notify(&r->w.n, r, ARCM_PREPAREFILESIZE, (r->state & ARS_OPENED) != 0, 0);
     return (r->state & ARS_OPENED) != 0;
 }
 
@@ -751,9 +766,9 @@ EXPORT uint32_t IAudioRec_GetLength(Recorder *r)
 EXPORT uint32_t IAudioRec_GetFileSize(Recorder *r)
 {
     int size;
-    pthread_mutex_lock(&r->lock);
+    pthread_mutex_lock(&r->w.lock);
     size = r->stream ? stream_size(r->stream) : 0;
-    pthread_mutex_unlock(&r->lock);
+    pthread_mutex_unlock(&r->w.lock);
     return size < 0 ? 0 : (uint32_t)size;
 }
 
@@ -767,32 +782,27 @@ EXPORT int IAudioRec_GetState(Recorder *r, int async)
 EXPORT short IAudioRec_GetUtilization(Recorder *r)
 {
     int64_t waiting;
-    pthread_mutex_lock(&r->lock);
+    pthread_mutex_lock(&r->w.lock);
     waiting = (r->state & ~ARS_OPENED) == ARS_RECORDING ? now_us() - r->last_capture : 0;
-    pthread_mutex_unlock(&r->lock);
+    pthread_mutex_unlock(&r->w.lock);
     waiting = waiting * 100 / (g_rec_buffer_ms * 1000);
     return (short)(waiting > 100 ? 100 : waiting < 0 ? 0 : waiting);
 }
 
 EXPORT int IAudioRec_SetCallback(Recorder *r, Callback cb, int param)
 {
-    return set_callback(&r->n, r, cb, param);
+    return set_callback(&r->w.n, r, cb, param);
 }
 
 EXPORT int IAudioRec_Release(Recorder *r)
 {
-    pthread_mutex_lock(&r->lock);
-    r->quit = 1;
-    pthread_cond_broadcast(&r->cond);
-    pthread_mutex_unlock(&r->lock);
-    if (r->started)
-        pthread_join(r->thread, NULL);
+    worker_stop(&r->w);
     if (r->enc && r->enc->stream)
         encoder_finalize(r->enc);
     stream_close_file(r->file);
     converter_close(r->mic);
     if (r->state & ARS_OPENED)
-        notify(&r->n, r, ARCM_CLOSE, 1, 0);
+        notify(&r->w.n, r, ARCM_CLOSE, 1, 0);
     free(r);
     return 0;
 }
