@@ -24,10 +24,25 @@ namespace Renvaren.Audio
 			m_bitsPerSample = bitsPerSample;
 		}
 
+		/// <summary>
+		/// Bytes per second.
+		/// </summary>
 		public int AverageBytesPerSecond { get { return m_averageBytesPerSecond; } }
+		/// <summary>
+		/// Bytes per sample frame, all channels.
+		/// </summary>
 		public short BlockAlign { get { return m_blockAlign; } }
+		/// <summary>
+		/// Channels - mono, stereo ...
+		/// </summary>
 		public short Channels { get { return m_channels; } }
+		/// <summary>
+		/// Samples per second.
+		/// </summary>
 		public int SampleRate { get { return m_sampleRate; } }
+		/// <summary>
+		/// Bits per sample.
+		/// </summary>
 		public int BitsPerSample { get { return m_bitsPerSample; } }
 	}
 	#endregion
