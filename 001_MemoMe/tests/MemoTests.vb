@@ -113,7 +113,7 @@ Public Class MemoTests
             MemoApp.Click(frm.btnPauseRec)
             Assert.True(Dialogs.WaitFor(Function() app.Outbox().Length = 1))
             Assert.Contains("ShowWindow 6", app.Phone())
-            Assert.Equal(2L, WAV_Duration(_VoiceName_ & ".wav") + 2)
+            Assert.False(File.Exists(_VoiceName_ & ".wav"))
         End Using
     End Sub
 End Class

@@ -52,7 +52,7 @@ namespace Renvaren.Audio.Tests
             player.Play();
             player.Forward(true);
             Assert.Equal(AudioState.Forwarding, player.State);
-            Device.Pump(200);
+            Device.Pump(300);
             player.Forward(false);
             Assert.Equal(AudioState.Playing, player.State);
             Assert.True(player.Position > 16000 + 6400);

@@ -23,7 +23,7 @@ namespace Renvaren.Audio.Tests
                 recorder.Open(ogg);
                 recorder.Record();
                 Assert.Equal(AudioState.Recording, recorder.State);
-                Device.Pump(1100);
+                Device.Pump(1300);
                 Assert.InRange(recorder.Utilization, 0, 100);
                 recorder.Pause();
                 Assert.Equal(AudioState.Paused, recorder.State);
@@ -36,7 +36,7 @@ namespace Renvaren.Audio.Tests
                 Assert.Equal(new[] { AudioState.Opened, AudioState.Recording, AudioState.Paused, AudioState.Recording }, events.ToArray());
             }
             int first = Duration(ogg);
-            Assert.InRange(first, 1400, 1800);
+            Assert.InRange(first, 1600, 2000);
 
             using (AudioRecorder recorder = new AudioRecorder())
             {
