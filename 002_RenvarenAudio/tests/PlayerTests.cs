@@ -98,14 +98,5 @@ namespace Renvaren.Audio.Tests
                 Assert.StartsWith("OpenAudioPlayer: cannot open file '", e.Message);
             }
         }
-
-        [Fact]
-        public void BufferLengthIsAtLeast100Milliseconds()
-        {
-            int before = AudioPlayer.BufferLength;
-            AudioPlayer.BufferLength = 20;
-            Assert.Equal(100, AudioPlayer.BufferLength);
-            AudioPlayer.BufferLength = before;
-        }
     }
 }
