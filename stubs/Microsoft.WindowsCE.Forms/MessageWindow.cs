@@ -24,10 +24,10 @@ namespace Microsoft.WindowsCE.Forms
             return m;
         }
 
-        public IntPtr HWnd { get { return m_hWnd; } set { m_hWnd = value; } }
-        public int Msg { get { return m_msg; } set { m_msg = value; } }
-        public IntPtr WParam { get { return m_wParam; } set { m_wParam = value; } }
-        public IntPtr LParam { get { return m_lParam; } set { m_lParam = value; } }
+        public IntPtr HWnd { get { return m_hWnd; } }
+        public int Msg { get { return m_msg; } }
+        public IntPtr WParam { get { return m_wParam; } }
+        public IntPtr LParam { get { return m_lParam; } }
     }
 
     public class MessageWindow : IDisposable

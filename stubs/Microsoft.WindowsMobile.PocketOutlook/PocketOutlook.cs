@@ -9,7 +9,7 @@ using System.Net.Mail;
 
 namespace Microsoft.WindowsMobile.PocketOutlook
 {
-    public class OutlookSession : IDisposable
+    public class OutlookSession
     {
         internal static string StorePath
         {
@@ -28,10 +28,6 @@ namespace Microsoft.WindowsMobile.PocketOutlook
         public EmailAccountCollection EmailAccounts
         {
             get { return new EmailAccountCollection(); }
-        }
-
-        public void Dispose()
-        {
         }
     }
 
