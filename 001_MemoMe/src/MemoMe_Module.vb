@@ -55,6 +55,7 @@ Module MemoMe_Module
   Public Sub PlayMemo()
     ' A new player is made on every call. StopPlay acts on the latest one, so it needs a prior
     ' PlayMemo.
+    If m_ap IsNot Nothing Then m_ap.Close()
     m_ap = New Renvaren.Audio.AudioPlayer(True)
     m_ap.Open(VoiceName)
     m_ap.Volume = &HFDE8
@@ -139,8 +140,9 @@ Module MemoMe_Module
     If Not File.Exists(MemoMe.INIFileName) Then
       Exit Function
     End If
+    Dim s As IO.StreamReader = Nothing
     Try
-      Dim s As IO.StreamReader = File.OpenText(MemoMe.INIFileName)
+      s = File.OpenText(MemoMe.INIFileName)
       _txtEmail_ = s.ReadLine
       _cmbLanguage_ = s.ReadLine
       _ChkSoundFX_ = IIf(s.ReadLine = "1", True, False)
@@ -160,6 +162,7 @@ Module MemoMe_Module
       End If
       s.Close()
     Catch ex As Exception
+      If s IsNot Nothing Then s.Close()
       If _cmbLanguage_ = "English" Then
         MsgBox("Error Loading INI" & vbCrLf & ex.Message)
       Else
@@ -184,23 +187,26 @@ Module MemoMe_Module
     End If
     Dim fs As New IO.FileStream(MediaFN, IO.FileMode.Open, IO.FileAccess.Read)
     Dim r As New IO.BinaryReader(fs)
-    chk = r.ReadChars(4)            'RIFF
-    vDataLen = r.ReadInt32()
-    WAV_Duration = vDataLen
-    chk = r.ReadChars(4)            'WAVE
-    chk = r.ReadChars(4)            'fmt_
-    vDataLen = r.ReadInt32()        'Sub Chuck2 Size
-    vDataLen = r.ReadInt16()        'wFormatTag
-    vDataLen = r.ReadInt16()        'nChanels
-    vDataLen = r.ReadInt32()        'nSamplesPerSec
-    vSamplesPerSec = vDataLen
-    vDataLen = r.ReadInt16()        'nAvgBytesPerSec:
-    vDataLen = r.ReadInt16()        'nBlockAlign:
-    vDataLen = r.ReadInt16()        '   nBitsPerSample:
-    vBitsPerSample = vDataLen
+    Try
+      chk = r.ReadChars(4)            'RIFF
+      vDataLen = r.ReadInt32()
+      WAV_Duration = vDataLen
+      chk = r.ReadChars(4)            'WAVE
+      chk = r.ReadChars(4)            'fmt_
+      vDataLen = r.ReadInt32()        'Sub Chuck2 Size
+      vDataLen = r.ReadInt16()        'wFormatTag
+      vDataLen = r.ReadInt16()        'nChanels
+      vDataLen = r.ReadInt32()        'nSamplesPerSec
+      vSamplesPerSec = vDataLen
+      vDataLen = r.ReadInt16()        'nAvgBytesPerSec:
+      vDataLen = r.ReadInt16()        'nBlockAlign:
+      vDataLen = r.ReadInt16()        '   nBitsPerSample:
+      vBitsPerSample = vDataLen
 
-    r.Close()
-    fs.Close()
+    Finally
+      r.Close()
+      fs.Close()
+    End Try
     WAV_Duration = CLng(WAV_Duration / (vSamplesPerSec * vBitsPerSample))
   End Function
 

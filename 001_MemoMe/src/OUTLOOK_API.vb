@@ -93,6 +93,7 @@ Module OUTLOOK_API
       ' The user clicked OK.
       Return contactDialog
     End If
+    contactDialog.Dispose()
     Return Nothing   ' The user did not click OK.
   End Function
 End Module

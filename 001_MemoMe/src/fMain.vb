@@ -20,6 +20,7 @@ Public Class fMain
     Dim PlaySecs As Integer
     Dim RecSecs As Integer
     Dim AutoRecSecs As Integer
+    Dim Paused As Boolean
 
     Private Sub TimerPlay_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerPLAY.Tick
         PlaySecs += 1
@@ -357,13 +358,14 @@ Resend:
         Dim oSession As OutlookSession
         Dim i As Integer
         Static AlreadyReset As Boolean
-        oSession = New OutlookSession
         If AlreadyReset Then Exit Sub
+        oSession = New OutlookSession
         ' The accounts are added only on the first call. The static guard keeps the list from
         ' filling up with duplicates on later calls.
         For i = 0 To oSession.EmailAccounts.Count - 1
             cmbHow2Send.Items.Add(oSession.EmailAccounts(i).Name)
         Next
+        oSession.Dispose()
         If cmbHow2Send.Items.Count > 0 Then cmbHow2Send.SelectedIndex = 0
         cmbLanguage.SelectedIndex = 0
         cmbRecordTime.SelectedIndex = 0
@@ -432,6 +434,9 @@ Resend:
         If AlreadyPressed = True Then
             lblTime.Visible = False
             btnPauseRec.Visible = False
+            ' A pause still on ends with this recording, so the next one starts unpaused.
+            Paused = False
+            btnPauseRec.ImageDefault = ibPause.ImageDefault
             AlreadyPressed = False
             ' Record() must run first to clear flgRECORD. MailMemo returns without sending while
             ' that flag is set.
@@ -472,7 +477,6 @@ Resend:
     ''' Pausing also stops the timer, so paused time does not count toward RECORD_DURATION.
     ''' </summary>
     Private Sub btnPauseRec_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPauseRec.Click
-        Static Paused As Boolean
         If Paused = False Then
             PauseRecording(True)
             TimerAutoPilot.Enabled = False

@@ -57,6 +57,11 @@ namespace Renvaren.Audio
 		/// </remarks>
 		public void Insert(int index, AudioFilter filter)
 		{
+			// As in Add, a filter may sit in only one collection at a time.
+			if (filter!=null && filter.Parent!=null)
+			{
+				throw new ArgumentException("Filter can't be in more collections");
+			}
 			this.List.Insert(index,filter);
 		}
 		/// <summary>

@@ -94,7 +94,13 @@ namespace Renvaren.Audio
 
 			// The native recorder is released before the encoder and stream it was opened with.
 			if(m_pRecorder != IntPtr.Zero)
+			{
+				// On the finalizer path the callback's delegate may be collected already, so the
+				// release must not call it.
+				if(!disposing)
+					AudioRecorderAPI.IAudioRec_SetCallback(m_pRecorder, null, 0);
 				AudioRecorderAPI.IAudioRec_Release(m_pRecorder);
+			}
 			m_pRecorder = IntPtr.Zero;
 
 			// Open suppressed finalization of the encoder and stream; re-registering lets their
@@ -457,7 +463,9 @@ namespace Renvaren.Audio
 			m_callbackFnc = new AudioRecorderAPI.AudioRecorderCallback(CallbackFnc);
 			if(m_callbackFnc != null)
 			{
-				m_callbackFncHandle = GCHandle.Alloc(m_callbackFnc);
+				// The field keeps the delegate alive as long as this recorder; a weak handle
+				// does not root the recorder, so one that is never disposed is still finalized.
+				m_callbackFncHandle = GCHandle.Alloc(m_callbackFnc, GCHandleType.Weak);
 				if(!AudioRecorderAPI.IAudioRec_SetCallback(m_pRecorder, m_callbackFnc, 0))
 					throw new AudioException("SetCallbackAudioRecorder");
 			}

@@ -156,17 +156,25 @@ namespace Renvaren.Audio
 			this.m_pAudioStream = null;
 			this.m_buffer = null;
 
+			// The block and the handles are zeroed as they are freed, so a second Dispose frees
+			// neither again.
 			if (m_pProp != IntPtr.Zero)
 			{
 				Marshal.FreeHGlobal(m_pProp);
+				m_pProp = IntPtr.Zero;
 			}
 			// The callback handles are freed only after the native encoder has been released
 			// above.
-			this.openCallbackHandle.Free();
-			this.encodeFrameCallbackHandle.Free();
-			this.sendMessageCallbackHandle.Free();
-			this.getPropertiesCallbackHandle.Free();
-			this.finalizeEncodingCallbackHandle.Free();		
+			if (this.openCallbackHandle.IsAllocated)
+				this.openCallbackHandle.Free();
+			if (this.encodeFrameCallbackHandle.IsAllocated)
+				this.encodeFrameCallbackHandle.Free();
+			if (this.sendMessageCallbackHandle.IsAllocated)
+				this.sendMessageCallbackHandle.Free();
+			if (this.getPropertiesCallbackHandle.IsAllocated)
+				this.getPropertiesCallbackHandle.Free();
+			if (this.finalizeEncodingCallbackHandle.IsAllocated)
+				this.finalizeEncodingCallbackHandle.Free();		
 		}
 		/// <summary>
 		/// Encodes a block of data with the specified length.

@@ -68,6 +68,8 @@ namespace Renvaren.Audio.Tests
                 Device.Pump(600);
             }
             AudioManager.Codecs.Remove(raw);
+            // the recorder disposed the encoder; disposing it again is harmless
+            encoder.Dispose();
 
             Assert.Equal(new[] { "open 16 1 8000 4", "finalize" }, encoder.Calls.ToArray());
             byte[] written = File.ReadAllBytes(file);

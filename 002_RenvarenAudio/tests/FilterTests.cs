@@ -90,6 +90,8 @@ namespace Renvaren.Audio.Tests
             player.Filters.Add(gain);
             Assert.Same(player.Filters, gain.Parent);
             Assert.Throws<ArgumentException>(() => recorder.Filters.Add(gain));
+            Assert.Throws<ArgumentException>(() => recorder.Filters.Insert(0, gain));
+            Assert.Same(player.Filters, gain.Parent);
             player.Filters.Remove(gain);
             recorder.Filters.Add(gain);
             Assert.Same(recorder.Filters, gain.Parent);

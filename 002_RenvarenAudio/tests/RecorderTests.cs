@@ -73,6 +73,32 @@ namespace Renvaren.Audio.Tests
             Assert.Equal(0, Device.Rms(new ArraySegment<short>(heard, 8000, heard.Length - 8000).ToArray()));
         }
 
+        [Fact]
+        public void ARecorderDroppedWithoutDisposeIsReleased()
+        {
+            Device.NewMicrophone(1000);
+            string wav = Device.TempFile(".wav");
+            RecordAndDrop(wav);
+            Device.Pump(200);
+            for (int i = 0; i < 3; i++)
+            {
+                GC.Collect();
+                GC.WaitForPendingFinalizers();
+            }
+            // released, so it records no more
+            long length = new FileInfo(wav).Length;
+            Device.Pump(500);
+            Assert.Equal(length, new FileInfo(wav).Length);
+        }
+
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
+        private static void RecordAndDrop(string wav)
+        {
+            AudioRecorder recorder = new AudioRecorder();
+            recorder.Open(wav);
+            recorder.Record();
+        }
+
         internal static int Duration(string file)
         {
             using (FileStream stream = File.OpenRead(file))

@@ -1,6 +1,7 @@
 // Stand-in for the phone's message window (Microsoft.WindowsCE.Forms.MessageWindow and Message).
 // A hidden control owns the handle; PostMessage, callable from any thread, queues the message to
-// that control's thread, where the WinForms message loop hands it to WndProc.
+// that control's thread, where the WinForms message loop hands it to WndProc. The table of windows
+// holds them weakly: as with a real window handle, it does not keep its owner alive.
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
@@ -32,7 +33,7 @@ namespace Microsoft.WindowsCE.Forms
 
     public class MessageWindow : IDisposable
     {
-        private static Dictionary<IntPtr, MessageWindow> m_windows = new Dictionary<IntPtr, MessageWindow>();
+        private static Dictionary<IntPtr, WeakReference> m_windows = new Dictionary<IntPtr, WeakReference>();
         private Control m_control;
         private IntPtr m_hWnd;
 
@@ -43,7 +44,7 @@ namespace Microsoft.WindowsCE.Forms
             m_hWnd = m_control.Handle;
             lock (m_windows)
             {
-                m_windows[m_hWnd] = this;
+                m_windows[m_hWnd] = new WeakReference(this);
             }
         }
 
@@ -61,10 +62,11 @@ namespace Microsoft.WindowsCE.Forms
         /// </summary>
         public static void PostMessage(ref Message m)
         {
+            WeakReference entry;
             MessageWindow window;
             lock (m_windows)
             {
-                if (!m_windows.TryGetValue(m.HWnd, out window))
+                if (!m_windows.TryGetValue(m.HWnd, out entry) || (window = (MessageWindow)entry.Target) == null)
                     return;
             }
             Message posted = m;

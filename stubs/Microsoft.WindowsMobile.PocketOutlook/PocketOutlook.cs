@@ -9,7 +9,7 @@ using System.Net.Mail;
 
 namespace Microsoft.WindowsMobile.PocketOutlook
 {
-    public class OutlookSession
+    public class OutlookSession : IDisposable
     {
         internal static string StorePath
         {
@@ -28,6 +28,13 @@ namespace Microsoft.WindowsMobile.PocketOutlook
         public EmailAccountCollection EmailAccounts
         {
             get { return new EmailAccountCollection(); }
+        }
+
+        /// <summary>
+        /// Ends the session; the folder store keeps nothing open between calls.
+        /// </summary>
+        public void Dispose()
+        {
         }
     }
 

@@ -13,9 +13,11 @@
 /* As Internal/AudioRecorderStructs.cs lays them out (natural alignment). */
 typedef struct {
     void *lpData;
-    uint32_t dwBufferLength, dwBytesRecorded, dwUser, dwFlags, dwLoops;
+    uint32_t dwBufferLength, dwBytesRecorded;
+    uintptr_t dwUser;
+    uint32_t dwFlags, dwLoops;
     void *lpNext;
-    uint32_t reserved;
+    uintptr_t reserved;
 } WaveHeader;
 
 typedef struct {

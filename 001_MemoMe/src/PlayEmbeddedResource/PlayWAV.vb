@@ -7,7 +7,9 @@ Namespace PlayEmbeddedResource
 Public Class PlayWAV
   Public Const SND_ASYNC As Integer = &H1
   Public Const SND_MEMORY As Integer = &H4
-  Public Declare Function PlaySound Lib "coredll.dll" (ByVal data() As Byte, ByVal hMod As IntPtr, ByVal dwFlags As Integer) As Boolean
+  Public Declare Function PlaySound Lib "coredll.dll" (ByVal data As IntPtr, ByVal hMod As IntPtr, ByVal dwFlags As Integer) As Boolean
+  ' The image of the sound now playing, pinned until the next sound stops it.
+  Private Shared m_hPlaying As GCHandle
 
   Public Shared Sub PlayWavResource(ByVal wav As String)
     Dim myAssembly As [Assembly]
@@ -22,9 +24,14 @@ Public Class PlayWAV
       If myStream.CanRead() Then
         Dim buffer(CInt(myStream.Length)) As Byte
         myStream.Read(buffer, 0, Int(myStream.Length))
+        myStream.Close()
         ' SND_MEMORY plays from the byte image. SND_ASYNC returns at once, so later code runs
-        ' while the sound plays.
-        PlaySound(buffer, System.IntPtr.Zero, SND_ASYNC Or SND_MEMORY)
+        ' while the sound plays from the image: it stays pinned until the next PlaySound, which
+        ' stops this sound, has returned.
+        Dim hPlayed As GCHandle = m_hPlaying
+        m_hPlaying = GCHandle.Alloc(buffer, GCHandleType.Pinned)
+        PlaySound(m_hPlaying.AddrOfPinnedObject(), System.IntPtr.Zero, SND_ASYNC Or SND_MEMORY)
+        If hPlayed.IsAllocated Then hPlayed.Free()
       End If
     Catch ex As Exception
     End Try

@@ -12,11 +12,11 @@ namespace Renvaren.Audio.Internal
 		public IntPtr lpData;
 		public uint dwBufferLength;
 		public uint dwBytesRecorded;
-		public uint dwUser;
+		public IntPtr dwUser;
 		public uint dwFlags;
 		public uint dwLoops;
 		public IntPtr lpNext;
-		public uint reserved;
+		public IntPtr reserved;
 	}
 
 	/// <summary>

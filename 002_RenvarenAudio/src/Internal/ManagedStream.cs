@@ -50,10 +50,10 @@ namespace Renvaren.Audio.Internal
 				m_buffer = new byte[count];
 			}
 
-			// The native side fills the scratch buffer from index 0, which is then copied to
-			// offset. The returned count may be below count.
+			// The native side fills the scratch buffer from index 0, and the bytes it read are
+			// copied to offset. The returned count may be below count.
 			int bytesRead = IOStreamAPI.IOStream_Read(m_IOStream, m_buffer, count);
-			Array.Copy(m_buffer, 0, array, offset, count);
+			Array.Copy(m_buffer, 0, array, offset, bytesRead);
 
 			return bytesRead;
 		}

@@ -53,7 +53,7 @@ namespace Renvaren.Audio.Internal
             RIOStream.RIOStream_SetTell(m_pRIOStream, Marshal.GetFunctionPointerForDelegate(tellCallback));
 
             releaseCallback = new ReleaseCallback(this.Release);
-            releaseCallbackHandle = GCHandle.Alloc(releaseCallback, GCHandleType.Pinned);
+            releaseCallbackHandle = GCHandle.Alloc(releaseCallback);
             RIOStream.RIOStream_SetRelease(m_pRIOStream, Marshal.GetFunctionPointerForDelegate(releaseCallback));
 
             getDataSizeCallback = new GetDataSizeCallback(this.GetDataSize);
