@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Runtime.CompilerServices;
 using Renvaren.Audio;
 using Xunit;
 
@@ -91,7 +92,7 @@ namespace Renvaren.Audio.Tests
             Assert.Equal(length, new FileInfo(wav).Length);
         }
 
-        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
+        [MethodImpl(MethodImplOptions.NoInlining)]
         private static void RecordAndDrop(string wav)
         {
             AudioRecorder recorder = new AudioRecorder();
