@@ -30,13 +30,13 @@ namespace Renvaren.Audio
 		/// Forwarding is PAUSED|PLAYING = 6, so testing the PAUSED bit alone would also match
 		/// forwarding. State therefore compares the whole masked value.
 		/// </summary>
-		private const int APS_FORWARDING		= 0x00000004|0x00000002; // APS_PAUSED|APS_PLAYING; thread suspended for playback
+		private const int APS_FORWARDING		= APS_PAUSED|APS_PLAYING; // thread suspended for playback
 		private const int APS_REWINDING			= 0x00000008;
 		/// <summary>
 		/// The mask is 0x0E and drops the opened bit. For example, state 0x07 masks to 0x06, which
 		/// is Forwarding.
 		/// </summary>
-		private const int APS_PLAYBACK_MASK		= 0x0000000C|0x00000002; // playback state
+		private const int APS_PLAYBACK_MASK		= APS_REWINDING|APS_PAUSED|APS_PLAYING; // playback state
 		
 		/// <summary>
 		/// Native command codes. They arrive as window messages offset by 1024.
@@ -80,12 +80,12 @@ namespace Renvaren.Audio
 			{
 				// Only messages 1025 to 1039 are handled, which are command codes 1 to 15.
 				// Everything else goes straight to the base.
-				if (m.Msg > 1024 && m.Msg < 1040)
+				if (m.Msg > Constants.WM_USER && m.Msg < Constants.WM_USER + 16)
 				{
 					AudioState audioState = AudioState.Unknown;
 					try
 					{
-						switch (m.Msg - 1024) 
+						switch (m.Msg - Constants.WM_USER) 
 						{
 							case AudioPlayer.APCM_OPEN: audioState = AudioState.Opened; break;
 							case AudioPlayer.APCM_CLOSE: audioState = AudioState.Closed; break;
@@ -106,7 +106,7 @@ namespace Renvaren.Audio
 						}
 						else if (m_pPlayer!=null)
 						{
-							m_pPlayer.OnAsyncCompleted( new AsyncCompletedEventArgs(audioState, ((int)m.LParam)==0?false:true));
+							m_pPlayer.OnAsyncCompleted( new AsyncCompletedEventArgs(audioState, (int)m.LParam != 0));
 						}
 					}
 					catch (Exception e)
@@ -114,7 +114,7 @@ namespace Renvaren.Audio
 						// Exceptions thrown by AsyncCompleted handlers are also routed to
 						// AsyncError.
 						if (m_pPlayer!=null) m_pPlayer.OnAsyncError( new AsyncErrorEventArgs(audioState,
-							((int)m.LParam)==0?false:true, e));
+							(int)m.LParam != 0, e));
 					}
 				}
 				// Every message, handled or not, still reaches the base WndProc.
@@ -683,7 +683,7 @@ namespace Renvaren.Audio
 				if (this.m_threadWorker!=null) 
 				{
 					Microsoft.WindowsCE.Forms.Message message = Microsoft.WindowsCE.Forms.Message.Create(this.m_threadWorker.Hwnd, 
-						1024 + msg,	(IntPtr) wParam, (IntPtr)lParam);
+						Constants.WM_USER + msg,	(IntPtr) wParam, (IntPtr)lParam);
 								
 					Microsoft.WindowsCE.Forms.MessageWindow.PostMessage( ref message );
 				}
