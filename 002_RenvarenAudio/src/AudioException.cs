@@ -37,9 +37,7 @@ namespace Renvaren.Audio
 			System.Text.StringBuilder buffer = new System.Text.StringBuilder(MAX_ERRORS * 1024);
 			Imports.Error.GetErrorDetails(buffer);
 			Imports.Error.ResetErrors();
-			string result = buffer.ToString();
-			buffer = null;
-			return result;
+			return buffer.ToString();
 		}
 		#endregion
 

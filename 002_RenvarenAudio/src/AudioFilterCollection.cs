@@ -130,13 +130,13 @@ namespace Renvaren.Audio
 		/// </summary>
 		internal IntPtr GetFirstFilter()
 		{
-			BuilChain();
+			BuildChain();
 			if (this.Count==0)
 				return IntPtr.Zero;
 			return this[0].IAudioFilter;
 		}
 
-		private void BuilChain()
+		private void BuildChain()
 		{
 			if (this.Count>0)
 			{
@@ -153,7 +153,7 @@ namespace Renvaren.Audio
 		}
 
 
-		#region Cotainer Events
+		#region Container Events
 		/// <summary>
 		/// Performs additional custom processes after inserting a new element into the collection instance.
 		/// </summary>
@@ -162,7 +162,7 @@ namespace Renvaren.Audio
 		protected override void OnInsertComplete(int index, Object value)
 		{
 			((AudioFilter)value).Parent = this;
-			// A newly inserted filter starts unlinked. Links are set only by BuilChain when a
+			// A newly inserted filter starts unlinked. Links are set only by BuildChain when a
 			// player opens. If this hook throws, CollectionBase removes the item again.
 			Renvaren.Audio.Imports.AudioFilter.IAudioFilter_SetSrc(((AudioFilter)value).IAudioFilter, IntPtr.Zero );
 			base.OnInsertComplete(index, value);

@@ -261,7 +261,7 @@ namespace Renvaren.Audio
 		{
 			// Wraps the native stream handed in by the encoder. The wrapper is disposed in
 			// Dispose.
-			m_pAudioStream = new ManagedStream(pStream);;
+			m_pAudioStream = new ManagedStream(pStream);
 			
 			// The format comes from the native wave format. Channels are narrowed to byte and the
 			// sample rate to int.

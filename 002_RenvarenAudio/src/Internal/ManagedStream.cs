@@ -29,9 +29,9 @@ namespace Renvaren.Audio.Internal
 
 		IntPtr m_IOStream = IntPtr.Zero;
 
-		public override int Read(byte[] array, int offset, int count) 
+		public override int Read(byte[] buffer, int offset, int count) 
 		{
-			if (array == null) {
+			if (buffer == null) {
 				throw new ArgumentNullException("buffer", "The buffer parameter cannot be null.");
 			}
 			if (offset < 0) {
@@ -40,7 +40,7 @@ namespace Renvaren.Audio.Internal
 			if (count < 0) {
 				throw new ArgumentOutOfRangeException("The count parameter cannot be less than zero.\ncount = " + count);
 			}
-			if (count > array.Length - offset) {
+			if (count > buffer.Length - offset) {
 				throw new ArgumentException("The count parameter exceeds the buffer's remaining length after offset.\ncount = " + count);
 			}
 
@@ -53,14 +53,14 @@ namespace Renvaren.Audio.Internal
 			// The native side fills the scratch buffer from index 0, and the bytes it read are
 			// copied to offset. The returned count may be below count.
 			int bytesRead = IOStreamAPI.IOStream_Read(m_IOStream, m_buffer, count);
-			Array.Copy(m_buffer, 0, array, offset, bytesRead);
+			Array.Copy(m_buffer, 0, buffer, offset, bytesRead);
 
 			return bytesRead;
 		}
     
-		public override void Write(byte[] array, int offset, int count) 
+		public override void Write(byte[] buffer, int offset, int count) 
 		{
-			if (array == null) {
+			if (buffer == null) {
 				throw new ArgumentNullException("buffer", "The buffer parameter cannot be null.");
 			}
 			if (offset < 0) {
@@ -69,7 +69,7 @@ namespace Renvaren.Audio.Internal
 			if (count < 0) {
 				throw new ArgumentOutOfRangeException("The count parameter cannot be less than zero.\ncount = " + count);
 			}
-			if (count > array.Length - offset) {
+			if (count > buffer.Length - offset) {
 				throw new ArgumentException("The count parameter exceeds the buffer's remaining length after offset.\ncount = " + count);
 			}
 
@@ -81,7 +81,7 @@ namespace Renvaren.Audio.Internal
 
 			// The native write reads from index 0, so the caller's slice is copied to the start of
 			// the scratch buffer.
-			Array.Copy(array, offset, m_buffer, 0, count);
+			Array.Copy(buffer, offset, m_buffer, 0, count);
 
 			IOStreamAPI.IOStream_Write(m_IOStream, m_buffer, count);
 		}

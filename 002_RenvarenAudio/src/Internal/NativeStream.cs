@@ -11,8 +11,7 @@ namespace Renvaren.Audio.Internal
     internal class NativeStream : IDisposable
     {
         /// <summary>
-        /// Origin codes the native side passes to Seek. Seek compares against the same values (0,
-        /// 1, 2) as literals.
+        /// Origin codes the native side passes to Seek.
         /// </summary>
         private const int FILE_BEGIN = 0;
         private const int FILE_CURRENT = 1;
@@ -261,20 +260,20 @@ namespace Renvaren.Audio.Internal
                 return -1;
             switch (origin)
             {
-                case 0:
-                // Any origin other than 1 or 2 is treated as the start of the stream. The new
+                case FILE_BEGIN:
+                // Any origin other than FILE_CURRENT or FILE_END is treated as the start of the stream. The new
                 // position is returned narrowed to int.
                 default:
                     {
                         return (int)m_baseStream.Seek(offset, SeekOrigin.Begin);
                     }
 
-                case 1:
+                case FILE_CURRENT:
                     {
                         return (int)m_baseStream.Seek(offset, SeekOrigin.Current);
                     }
 
-                case 2:
+                case FILE_END:
                     {
                         return (int)m_baseStream.Seek(offset, SeekOrigin.End);
                     }
