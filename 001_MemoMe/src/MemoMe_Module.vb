@@ -103,7 +103,6 @@ Module MemoMe_Module
   ''' ShowMsgs False, so no success or failure box appears here.
   ''' </summary>
   Public Function SendMailMemo_OUTLOOK() As Boolean
-    Dim RetVal As Boolean = False
     Dim TheSubject, MyMsg As String
     TheSubject = ""
     MyMsg = ""
@@ -120,12 +119,10 @@ Module MemoMe_Module
       If TheSubject = "" Then TheSubject = "MemoMe - " & Format(Now, "Short Date") & " - " & Format(Now, "hh:mm:ss")
       MyMsg = "MemoMe - מזכרים קוליים" & vbCrLf & "מבית חברת תוכנה לדוגמה" & vbCrLf & "www.vendor.example"
     End If
-    RetVal = OutlookSendMail(_cmbHow2Send_, _txtEmail_, _txtEmail_, "", "", TheSubject, MyMsg & vbCrLf, MemoMe.OUTLOOK_API.AttachmentList, False, False)
-    Return RetVal
+    Return OutlookSendMail(_cmbHow2Send_, _txtEmail_, _txtEmail_, "", "", TheSubject, MyMsg & vbCrLf, MemoMe.OUTLOOK_API.AttachmentList, False, False)
   End Function
 
   Public Function ChkINI() As Boolean
-    Dim EXEStr As String = AppPath & "\MemoMe_Config.exe"
     If File.Exists(AppPath & "\MemoMe.INI") Then Return True Else Return False
   End Function
 
@@ -135,8 +132,6 @@ Module MemoMe_Module
   ''' CInt. Fields read before the failure keep their new values.
   ''' </summary>
   Public Function LoadINI() As Boolean
-    Dim i As Integer = 0
-    Dim Ret As Boolean = False
     If Not File.Exists(MemoMe.INIFileName) Then
       Exit Function
     End If
@@ -170,17 +165,17 @@ Module MemoMe_Module
       End If
       Exit Function
     End Try
-    Ret = True
-    Return Ret
+    Return True
   End Function
 
   ''' <summary>
   ''' Returns 0 for a missing file. The result is the RIFF chunk size divided by vSamplesPerSec *
-  ''' vBitsPerSample and rounded by CLng. For example, 1,280,036 / (8000 * 16) gives 10.
+  ''' vBlockAlign, the bytes per second, and rounded by CLng. For example, 1,280,036 / (8000 * 2)
+  ''' gives 80.
   ''' </summary>
   Public Function WAV_Duration(ByVal MediaFN As String) As Long
-    Dim vDataLen As Long, vSamplesPerSec As Long, vNumChans As Integer
-    Dim vBitsPerSample As Integer
+    Dim vDataLen As Long, vSamplesPerSec As Long
+    Dim vBlockAlign As Integer
     Dim chk() As Char = New Char(4) {}
     If Not IO.File.Exists(MediaFN) Then
       Return 0
@@ -198,16 +193,16 @@ Module MemoMe_Module
       vDataLen = r.ReadInt16()        'nChanels
       vDataLen = r.ReadInt32()        'nSamplesPerSec
       vSamplesPerSec = vDataLen
-      vDataLen = r.ReadInt16()        'nAvgBytesPerSec:
-      vDataLen = r.ReadInt16()        'nBlockAlign:
-      vDataLen = r.ReadInt16()        '   nBitsPerSample:
-      vBitsPerSample = vDataLen
+      vDataLen = r.ReadInt16()        'nAvgBytesPerSec: low word
+      vDataLen = r.ReadInt16()        'nAvgBytesPerSec: high word
+      vDataLen = r.ReadInt16()        'nBlockAlign
+      vBlockAlign = vDataLen
 
     Finally
       r.Close()
       fs.Close()
     End Try
-    WAV_Duration = CLng(WAV_Duration / (vSamplesPerSec * vBitsPerSample))
+    WAV_Duration = CLng(WAV_Duration / (vSamplesPerSec * vBlockAlign))
   End Function
 
   ''' <summary>
@@ -313,7 +308,6 @@ Module MemoMe_Module
 
   Public Function GetSubjectLine() As String
     Dim frm As New frmSubjectLine
-    Dim txtSubjLine As String = ""
     frm.ShowDialog()
     Return RetStr
   End Function

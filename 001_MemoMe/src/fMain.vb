@@ -93,7 +93,6 @@ Resend:
     End Sub
     Private Function Send() As Boolean
         Send = False
-        Dim i As Integer = 0
         OUTLOOK_API.AttachmentList.Items.Clear()
         OUTLOOK_API.AttachmentList.Items.Add(VoiceName)
         Send = SendMailMemo_OUTLOOK()
@@ -345,7 +344,7 @@ Resend:
                 Toolbar_Select(0)
             End If
         End If
-        lblVersion.Text = "V 1.6.0"
+        lblVersion.Text = AppVersion
 
 
         ResetFields()

@@ -14,7 +14,7 @@ Public Class PlayWAV
   Public Shared Sub PlayWavResource(ByVal wav As String)
     Dim myAssembly As [Assembly]
     Dim myStream As Stream
-    Dim sAsmName As String = Assembly.GetExecutingAssembly().GetName().Name.ToString()
+    Dim sAsmName As String = Assembly.GetExecutingAssembly().GetName().Name
     myAssembly = Assembly.GetExecutingAssembly()
     ' The resource name is the assembly name plus the file name, for example
     ' "<assembly>.Tick.wav". A missing resource makes CanRead throw, and the empty Catch turns
