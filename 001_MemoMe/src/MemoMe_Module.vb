@@ -123,7 +123,7 @@ Module MemoMe_Module
   End Function
 
   Public Function ChkINI() As Boolean
-    If File.Exists(AppPath & "\MemoMe.INI") Then Return True Else Return False
+    If File.Exists(INIFileName) Then Return True Else Return False
   End Function
 
   ''' <summary>
