@@ -170,7 +170,7 @@ Module MemoMe_Module
 
   ''' <summary>
   ''' Returns 0 for a missing file. The result is the RIFF chunk size divided by vSamplesPerSec *
-  ''' vBlockAlign, the bytes per second, and rounded by CLng. For example, 1,280,036 / (8000 * 2)
+  ''' vBlockAlign (the bytes per second) and rounded by CLng. For example, 1,280,036 / (8000 * 2)
   ''' gives 80.
   ''' </summary>
   Public Function WAV_Duration(ByVal MediaFN As String) As Long

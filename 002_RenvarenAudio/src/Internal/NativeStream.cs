@@ -261,8 +261,8 @@ namespace Renvaren.Audio.Internal
             switch (origin)
             {
                 case FILE_BEGIN:
-                // Any origin other than FILE_CURRENT or FILE_END is treated as the start of the stream. The new
-                // position is returned narrowed to int.
+                // Any origin other than FILE_CURRENT or FILE_END is treated as the start of the
+                // stream. The new position is returned narrowed to int.
                 default:
                     {
                         return (int)m_baseStream.Seek(offset, SeekOrigin.Begin);
